@@ -487,10 +487,10 @@ Public Class Form1
 		Try
 
 			Select Case e
-				Case DataTreeView.EditType.ForeignTable
+				Case DataTreeView.EditType.Foreign
 					Dim carFacade As New CarFacade()
 					carFacade.DeleteCar(ID)
-				Case DataTreeView.EditType.PrimaryTable
+				Case DataTreeView.EditType.Primary
 					Dim dealerFacade As New DealerFacade()
 					dealerFacade.DeleteDealer(ID)
 			End Select
@@ -508,7 +508,7 @@ Public Class Form1
 		Try
 			Dim tv As DataTreeView = DirectCast(sender, DataTreeView)
 			Select Case e.Edit
-				Case Gui.DataTreeView.EditType.ForeignTable
+				Case Gui.DataTreeView.EditType.Foreign
 					Dim carFacade As New CarFacade()
 					' CInt and CStr on these columns need non-null values in every row.
 					For Each dr As DataRow In e.Table.Rows
@@ -527,7 +527,7 @@ Public Class Form1
 						End With
 						carFacade.UpdateCar(car)
 					Next
-				Case Gui.DataTreeView.EditType.PrimaryTable
+				Case Gui.DataTreeView.EditType.Primary
 					Dim dealerFacade As New DealerFacade()
 					For Each dr As DataRow In e.Table.Rows
 						Dim dealer As New Dealer
