@@ -45,8 +45,8 @@ Namespace Database.Business
 #Region " Initialization Code "
 
     Private Sub InitializeClass()
-
-
+      Me.m_CarProxy = New CarProxy(Me)
+      Me.InitializeHandlers()
     End Sub
 
     Private Sub InitializeHandlers()

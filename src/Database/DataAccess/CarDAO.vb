@@ -197,7 +197,7 @@ Namespace Database.DataAccess
 
       Dim db As AccessDb = New AccessDb()
 
-      db.GetDataTable(SQL.ToString())
+      db.Update(SQL.ToString())
 
       db = Nothing
     End Sub
@@ -209,7 +209,7 @@ Namespace Database.DataAccess
       SQL.Append(WhereSQL)
 
       Dim db As AccessDb = New AccessDb()
-      db.GetDataTable(SQL.ToString())
+      db.Update(SQL.ToString())
       db = Nothing
     End Sub
 #End Region 'Methods
