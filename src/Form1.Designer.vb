@@ -137,7 +137,7 @@ Partial Class Form1
 		Me.DataTreeView1.ForeignRule = CType(resources.GetObject("DataTreeView1.ForeignRule"), Sample.Rules.ForeignRule)
 		Me.DataTreeView1.ImageIndex = 0
 		Me.DataTreeView1.ImageList = Me.imageList1
-		Me.DataTreeView1.Location = New System.Drawing.Point(331, 36)
+		Me.DataTreeView1.Location = New System.Drawing.Point(12, 36)
 		Me.DataTreeView1.Name = "DataTreeView1"
 		Me.DataTreeView1.PrimaryRule = CType(resources.GetObject("DataTreeView1.PrimaryRule"), Sample.Rules.PrimaryRule)
 		Me.DataTreeView1.SelectedImageIndex = 0
@@ -153,7 +153,7 @@ Partial Class Form1
 		Me.DataTreeView2.ForeignRule = CType(resources.GetObject("DataTreeView2.ForeignRule"), Sample.Rules.ForeignRule)
 		Me.DataTreeView2.ImageIndex = 0
 		Me.DataTreeView2.ImageList = Me.imageList1
-		Me.DataTreeView2.Location = New System.Drawing.Point(12, 36)
+		Me.DataTreeView2.Location = New System.Drawing.Point(331, 36)
 		Me.DataTreeView2.Name = "DataTreeView2"
 		Me.DataTreeView2.PrimaryRule = CType(resources.GetObject("DataTreeView2.PrimaryRule"), Sample.Rules.PrimaryRule)
 		Me.DataTreeView2.SelectedImageIndex = 0

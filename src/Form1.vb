@@ -416,6 +416,11 @@ Public Class Form1
 		End Select
 	End Sub
 
+	Private Sub DataTreeView_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles DataTreeView1.AfterLabelEdit, DataTreeView2.AfterLabelEdit
+		' Runs after the tree's own check: a label that it did not refuse goes into the node's row.
+		If Not e.CancelEdit AndAlso Not e.Label Is Nothing Then EditNode(e.Node, e.Label)
+	End Sub
+
 	Private Sub btnAccept1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAccept1.Click
 		Dim dr As DataRow = Nothing
 		Cursor = Cursors.WaitCursor
@@ -501,8 +506,8 @@ Public Class Form1
 
 
 	''' <summary>
-	''' Writes every row in e.Table back through the facade, one update call per row. The columns
-	''' come from the sending tree's rules.
+	''' Writes every row in e.Table that is not marked deleted back through the facade, one update
+	''' call per row. The columns come from the sending tree's rules.
 	''' </summary>
 	Private Sub OnTreeUpdated(ByVal sender As Object, ByVal e As Gui.DataTreeEventArgs)
 		Try
@@ -512,6 +517,7 @@ Public Class Form1
 					Dim carFacade As New CarFacade()
 					' CInt and CStr on these columns need non-null values in every row.
 					For Each dr As DataRow In e.Table.Rows
+						If dr.RowState = DataRowState.Deleted Then Continue For
 						Dim car As New Car
 						Dim carID As Integer = CInt(dr(tv.ForeignRule.PrimaryKeyColumn))
 						Dim dealerID As Integer = CInt(dr(tv.ForeignRule.ForeignKeyColumn))
@@ -530,6 +536,7 @@ Public Class Form1
 				Case Gui.DataTreeView.EditType.Primary
 					Dim dealerFacade As New DealerFacade()
 					For Each dr As DataRow In e.Table.Rows
+						If dr.RowState = DataRowState.Deleted Then Continue For
 						Dim dealer As New Dealer
 						Dim id As Integer = CInt(dr(tv.PrimaryRule.PrimaryKeyColumn))
 						Dim sequence As Integer = CInt(dr(tv.PrimaryRule.SortByColumn))

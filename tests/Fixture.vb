@@ -30,6 +30,38 @@ Friend Module Fixture
         Return True
     End Function
 
+    ''' <summary>
+    ''' Waits, with a time limit, until the trees' background writes have stopped.
+    ''' </summary>
+    Friend Sub QuietDatabase()
+        Dim last As DateTime
+        WaitFor(Function()
+                    Dim now As DateTime = File.GetLastWriteTimeUtc(Folder & "sample.mdb")
+                    Dim quiet As Boolean = now = last
+                    last = now
+                    Thread.Sleep(400)
+                    Return quiet
+                End Function)
+    End Sub
+
+    ''' <summary>
+    ''' Runs action, closing each modal window that it opens; returns their titles.
+    ''' </summary>
+    Friend Function Dialogs(ByVal action As Action) As String()
+        Dim seen As New List(Of String)
+        Using closer As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub()
+                                        For Each w As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToArray()
+                                            seen.Add(w.Text)
+                                            w.Close()
+                                        Next
+                                    End Sub
+            closer.Start()
+            action()
+        End Using
+        Return seen.ToArray()
+    End Function
+
     Friend Function Scalar(ByVal sql As String) As Object
         Return New AccessDb().GetScalar(sql)
     End Function

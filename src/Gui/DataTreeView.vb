@@ -367,29 +367,28 @@ Namespace Gui
 
                 Dim p As Point = Me.PointToClient(New Point(e.X, e.Y))
                 Dim target As TreeNode = MyBase.GetNodeAt(p)
-                ' The ancestor check runs only when the node under the cursor changes. On other
-                ' calls the earlier Effect is overwritten with Move at the end.
+                ' The node under the cursor is selected when it changes; the ancestor check runs on
+                ' every call.
                 If Not SelectedNode Is target Then
 
                     '   Select the node currently under the cursor
                     SelectedNode = target
-
-                    '   Check that the selected node is not the dragged node or 
-                    '   a descendant of the dragged node
-                    Dim n As TreeNode = _
-                      CType(e.Data.GetData(NodeObject), TreeNode)
-                    ' Walking up to the top stops a node from being dropped onto itself or one of
-                    ' its descendants.
-                    Do Until target Is Nothing
-                        If target Is n Then
-                            e.Effect = System.Windows.Forms.DragDropEffects.None
-                            Exit Sub
-                        Else
-                            target = target.Parent ' Recurse to top even!
-                        End If
-                    Loop
-
                 End If
+
+                '   Check that the selected node is not the dragged node or 
+                '   a descendant of the dragged node
+                Dim n As TreeNode = _
+                  CType(e.Data.GetData(NodeObject), TreeNode)
+                ' Walking up to the top stops a node from being dropped onto itself or one of
+                ' its descendants.
+                Do Until target Is Nothing
+                    If target Is n Then
+                        e.Effect = System.Windows.Forms.DragDropEffects.None
+                        Exit Sub
+                    Else
+                        target = target.Parent ' Recurse to top even!
+                    End If
+                Loop
 
                 e.Effect = System.Windows.Forms.DragDropEffects.Move
             Catch ex As Exception
@@ -737,6 +736,7 @@ Namespace Gui
 
                 ' The root label is the table name and cannot be renamed.
                 If e.Node Is Me.Nodes(0) Then
+                    e.CancelEdit = True
                     e.Node.EndEdit(True)
                     Exit Sub
                 End If
