@@ -153,12 +153,15 @@ Public Class FormTests
     <Fact>
     Public Sub EditRenamesTheNodeRowAndStoresIt()
         Dim wagon As TreeNode = Node(tree2, "City Motors", "Wagon")
-        Menu(tree2, wagon, "Edit")
-        Assert.True(tree2.LabelEdit)
-        Assert.Empty(Rename(wagon, "Estate Wagon"))
-        Assert.Equal("Estate Wagon", wagon.Text)
-        Assert.Equal("Estate Wagon", Row(wagon)("Name"))
-        Assert.True(WaitFor(Function() "Estate Wagon".Equals(Scalar("SELECT [Name] FROM [Cars] WHERE [CarID]=3"))))
+        ' Renames in a row: each is stored by the update that it starts, as no other write follows.
+        For Each name As String In New String() {"Estate Wagon", "Wagon 2", "Wagon 3", "Wagon 4", "Wagon 5", "Wagon 6"}
+            Menu(tree2, wagon, "Edit")
+            Assert.True(tree2.LabelEdit)
+            Assert.Empty(Rename(wagon, name))
+            Assert.Equal(name, wagon.Text)
+            Assert.Equal(name, Row(wagon)("Name"))
+            Assert.True(WaitFor(Function() name.Equals(Scalar("SELECT [Name] FROM [Cars] WHERE [CarID]=3"))), name)
+        Next
     End Sub
 
     <Fact>

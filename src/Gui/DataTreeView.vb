@@ -713,16 +713,20 @@ Namespace Gui
         Private Sub DelegateFunction(ByVal ds As DataSet)
             ' Update each table
             Try
-                Dim dt As DataTable
-                For Each dt In ds.Tables
-                    Dim et As EditType = EditType.Foreign
-                    ' Any table whose name is not the primary table's is reported as Foreign.
-                    If dt.TableName = PrimaryRule.TableName Then
-                        et = EditType.Primary
-                    End If
-                    ' Fire the event
-                    RaiseEvent TreeUpdated(Me, New DataTreeEventArgs(et, dt))
-                Next
+                ' One update of a DataSet at a time: the last one to run reads the rows after
+                ' every change that queued an update, and no older read is written after it.
+                SyncLock ds
+                    Dim dt As DataTable
+                    For Each dt In ds.Tables
+                        Dim et As EditType = EditType.Foreign
+                        ' Any table whose name is not the primary table's is reported as Foreign.
+                        If dt.TableName = PrimaryRule.TableName Then
+                            et = EditType.Primary
+                        End If
+                        ' Fire the event
+                        RaiseEvent TreeUpdated(Me, New DataTreeEventArgs(et, dt))
+                    Next
+                End SyncLock
             Catch ex As Exception
                 MsgBox(ex.Message)
             End Try
@@ -750,7 +754,9 @@ Namespace Gui
                             e.Node.EndEdit(False)
 
                             Dim ds As DataSet = CType(e.Node.Tag, DataRow).Table.DataSet
-                            UpdateHierarchy(ds)
+                            ' Posted to the tree's message loop: the update starts only after every
+                            ' AfterLabelEdit handler, Form1's EditNode among them, has set the row.
+                            Me.BeginInvoke(New TaskDelegate(AddressOf UpdateHierarchy), ds)
                         Else
                             ' Cancel the label edit action, inform the user, and 
                             ' place the node in edit mode again. 
