@@ -309,6 +309,8 @@ Public Class Form1
 				car = Nothing
 			End If
 		Catch ex As Exception
+			' A row that joined the table before a failed insert has no key: it leaves again.
+			If Not dr Is Nothing AndAlso dr.RowState = DataRowState.Added Then dr.Table.Rows.Remove(dr)
 			Throw
 		End Try
 	End Sub
@@ -501,15 +503,18 @@ Public Class Form1
 			End Select
 
 		Catch ex As Exception
+			MsgBox(ex.Message)
 		End Try
 	End Sub
 
 
 	''' <summary>
 	''' Writes every row in e.Table that is not marked deleted back through the facade, one update
-	''' call per row. The columns come from the sending tree's rules.
+	''' call per row. The columns come from the sending tree's rules. A row that cannot be written
+	''' is passed over, so the rows after it are still written, and the first error is shown at the end.
 	''' </summary>
 	Private Sub OnTreeUpdated(ByVal sender As Object, ByVal e As Gui.DataTreeEventArgs)
+		Dim failure As Exception = Nothing
 		Try
 			Dim tv As DataTreeView = DirectCast(sender, DataTreeView)
 			Select Case e.Edit
@@ -518,40 +523,50 @@ Public Class Form1
 					' CInt and CStr on these columns need non-null values in every row.
 					For Each dr As DataRow In e.Table.Rows
 						If dr.RowState = DataRowState.Deleted Then Continue For
-						Dim car As New Car
-						Dim carID As Integer = CInt(dr(tv.ForeignRule.PrimaryKeyColumn))
-						Dim dealerID As Integer = CInt(dr(tv.ForeignRule.ForeignKeyColumn))
-						Dim parentID As Integer = CInt(dr(tv.ForeignRule.ParentIDColumn))
-						Dim sequence As Integer = CInt(dr(tv.ForeignRule.SortByColumn))
-						Dim name As String = CStr(dr(tv.ForeignRule.TextColumn))
-						With car
-							.CarID = carID
-							.DealerID = dealerID
-							.ParentID = parentID
-							.Name = name
-							.Sequence = sequence
-						End With
-						carFacade.UpdateCar(car)
+						Try
+							Dim car As New Car
+							Dim carID As Integer = CInt(dr(tv.ForeignRule.PrimaryKeyColumn))
+							Dim dealerID As Integer = CInt(dr(tv.ForeignRule.ForeignKeyColumn))
+							Dim parentID As Integer = CInt(dr(tv.ForeignRule.ParentIDColumn))
+							Dim sequence As Integer = CInt(dr(tv.ForeignRule.SortByColumn))
+							Dim name As String = CStr(dr(tv.ForeignRule.TextColumn))
+							With car
+								.CarID = carID
+								.DealerID = dealerID
+								.ParentID = parentID
+								.Name = name
+								.Sequence = sequence
+							End With
+							carFacade.UpdateCar(car)
+						Catch ex As Exception
+							If failure Is Nothing Then failure = ex
+						End Try
 					Next
 				Case Gui.DataTreeView.EditType.Primary
 					Dim dealerFacade As New DealerFacade()
 					For Each dr As DataRow In e.Table.Rows
 						If dr.RowState = DataRowState.Deleted Then Continue For
-						Dim dealer As New Dealer
-						Dim id As Integer = CInt(dr(tv.PrimaryRule.PrimaryKeyColumn))
-						Dim sequence As Integer = CInt(dr(tv.PrimaryRule.SortByColumn))
-						Dim name As String = CStr(dr(tv.PrimaryRule.TextColumn))
-						With dealer
-							.DealerID = id
-							.Name = name
-							.Sequence = sequence
-						End With
-						dealerFacade.UpdateDealer(dealer)
+						Try
+							Dim dealer As New Dealer
+							Dim id As Integer = CInt(dr(tv.PrimaryRule.PrimaryKeyColumn))
+							Dim sequence As Integer = CInt(dr(tv.PrimaryRule.SortByColumn))
+							Dim name As String = CStr(dr(tv.PrimaryRule.TextColumn))
+							With dealer
+								.DealerID = id
+								.Name = name
+								.Sequence = sequence
+							End With
+							dealerFacade.UpdateDealer(dealer)
+						Catch ex As Exception
+							If failure Is Nothing Then failure = ex
+						End Try
 					Next
 			End Select
 
 		Catch ex As Exception
+			failure = ex
 		End Try
+		If Not failure Is Nothing Then MsgBox(failure.Message)
 	End Sub
 #End Region
 

@@ -23,7 +23,7 @@ Public Class DataTests
 
         facade.DeleteDealer(id)
         Assert.Equal(3, facade.GetAllDealers().Count)
-        Assert.ThrowsAny(Of Exception)(Function() facade.GetDealer(id))
+        Assert.Null(facade.GetDealer(id))
     End Sub
 
     <Fact>
@@ -53,7 +53,7 @@ Public Class DataTests
 
         facade.DeleteCar(id)
         Assert.Equal(11, facade.GetAllCars().Count)
-        Assert.ThrowsAny(Of Exception)(Function() facade.GetCar(id))
+        Assert.Null(facade.GetCar(id))
     End Sub
 
     <Fact>
@@ -89,6 +89,12 @@ Public Class DataTests
         Assert.Equal(2, dealer.Cars.Cars.Count)
 
         Assert.Equal("City Motors", New CarFacade().GetCar(4).Dealer.Name)
+
+        ' A list given to a proxy before any read is the one that it keeps.
+        Dim proxy As New Sample.Database.Proxy.CarProxy(dealer)
+        Dim given As New ArrayList
+        proxy.Cars = given
+        Assert.Same(given, proxy.Cars)
     End Sub
 
     <Fact>

@@ -60,14 +60,21 @@ Public Class FormTests
     ''' the tree allows the move.
     ''' </summary>
     Private Shared Function Drag(ByVal node As TreeNode, ByVal target As TreeNode) As DragDropEffects
-        Dim tree As DataTreeView = CType(target.TreeView, DataTreeView)
-        Dim p As Point = tree.PointToScreen(New Point(target.Bounds.X + 2, target.Bounds.Y + 2))
+        Return Drag(node, CType(target.TreeView, DataTreeView), New Point(target.Bounds.X + 2, target.Bounds.Y + 2))
+    End Function
+
+    Private Shared Function Drag(ByVal node As TreeNode, ByVal tree As DataTreeView, ByVal at As Point) As DragDropEffects
+        Dim p As Point = tree.PointToScreen(at)
         Dim e As New DragEventArgs(New DataObject(node), 0, p.X, p.Y, DragDropEffects.Move, DragDropEffects.None)
         Raise(tree, "OnDragEnter", e)
         Raise(tree, "OnDragOver", e)
         Raise(tree, "OnDragOver", e)
         If e.Effect = DragDropEffects.Move Then Raise(tree, "OnDragDrop", tree, e)
         Return e.Effect
+    End Function
+
+    Private Shared Function Modal() As Boolean
+        Return Application.OpenForms.Cast(Of Form).Any(Function(f) f.Modal)
     End Function
 
     Private Shared Function Seq(ByVal id As Integer) As Object
@@ -192,6 +199,16 @@ Public Class FormTests
         Assert.Equal(New String() {"Sedan", "Coupe", "Wagon"}, TreeTests.Texts(Node(tree1, "City Motors").Nodes))
         Assert.Equal(New String() {"Sedan LX", "Sedan GT"}, TreeTests.Texts(Node(tree1, "City Motors", "Sedan").Nodes))
         Assert.True(WaitFor(Function() Seq(1).Equals(0L) AndAlso Seq(2).Equals(1L) AndAlso Seq(3).Equals(2L)))
+
+        ' Cars inserted while the nudge's updates run: no update reads the rows as they change.
+        Assert.Empty(Dialogs(Sub()
+                                 Menu(tree1, Node(tree1, "City Motors", "Sedan"), "Nudge Down")
+                                 For i As Integer = 1 To 5
+                                     Menu(tree1, Node(tree1, "Harbour Cars", "Estate"), "Insert")
+                                 Next
+                                 Assert.True(WaitFor(Function() Seq(1).Equals(1L) AndAlso Seq(2).Equals(0L)))
+                                 QuietDatabase()
+                             End Sub))
     End Sub
 
     <Fact>
@@ -211,6 +228,11 @@ Public Class FormTests
         Menu(tree2, tree2.Nodes(0), "Delete")
         Assert.Equal(2, tree2.Nodes(0).Nodes.Count)
         Assert.Equal(2L, Scalar("SELECT COUNT(*) FROM [Dealers]"))
+
+        ' A delete that the database refuses is reported.
+        Dim db As New Sample.Database.AccessDb()
+        db.Update("ALTER TABLE [Cars] RENAME TO [Gone]")
+        Assert.Single(Dialogs(Sub() Menu(tree1, Node(tree1, "City Motors", "Coupe"), "Delete")))
     End Sub
 
     <Fact>
@@ -239,25 +261,41 @@ Public Class FormTests
         Assert.NotNull(Node(tree2, "City Motors", "Sedan", "Sedan GT", "Estate"))
         Assert.True(WaitFor(Function() "1 5".Equals(String.Join(" ", _
             Scalar("SELECT [DealerID] FROM [Cars] WHERE [CarID]=11"), Scalar("SELECT [ParentID] FROM [Cars] WHERE [CarID]=11")))))
+
+        ' Onto a dealer of the other tree, with its sub-cars: every original row leaves its table.
+        Dim sedan As TreeNode = Node(tree1, "City Motors", "Sedan")
+        Dim rows As DataRow() = {Row(sedan), Row(sedan.Nodes(0)), Row(sedan.Nodes(1))}
+        Drag(sedan, Node(tree2, "Harbour Cars"))
+        Assert.Equal(New String() {"Sedan LX", "Sedan GT"}, TreeTests.Texts(Node(tree2, "Harbour Cars", "Sedan").Nodes))
+        Assert.All(rows, Sub(r) Assert.Equal(DataRowState.Deleted, r.RowState))
+        Assert.True(WaitFor(Function() "3 -1 3 1".Equals(String.Join(" ", Scalar("SELECT [DealerID] FROM [Cars] WHERE [CarID]=1"), _
+            Scalar("SELECT [ParentID] FROM [Cars] WHERE [CarID]=1"), Scalar("SELECT [DealerID] FROM [Cars] WHERE [CarID]=5"), _
+            Scalar("SELECT [ParentID] FROM [Cars] WHERE [CarID]=5")))))
     End Sub
 
     <Fact>
-    Public Sub DropOntoItselfOrItsOwnSubCarIsRefused()
+    Public Sub DropOntoItselfItsOwnSubCarOrEmptySpaceMovesNothing()
         tree1.ExpandAll()
         Dim sedan As TreeNode = Node(tree1, "City Motors", "Sedan")
         Assert.Equal(DragDropEffects.None, Drag(sedan, sedan.Nodes(1)))
         Assert.Equal(DragDropEffects.None, Drag(sedan, sedan))
+        Drag(sedan, tree2, New Point(5, tree2.ClientSize.Height - 5))
         Assert.Equal(New String() {"Sedan LX", "Sedan GT"}, TreeTests.Texts(Node(tree1, "City Motors", "Sedan").Nodes))
+        Assert.Equal(New String() {"Dealers"}, TreeTests.Texts(tree2.Nodes))
     End Sub
 
     <Fact>
-    Public Sub AcceptStoresTheRowsAfterADeletedOne()
+    Public Sub AcceptStoresTheRowsAfterADeletedOrAnUnwritableOne()
         tree1.DeleteNode(Node(tree1, "City Motors"))
+        Row(Node(tree1, "Hillside Autos", "Pickup"))("Sequence") = DBNull.Value
         Row(Node(tree1, "Harbour Cars"))("Name") = "Harbour Motors"
         Row(Node(tree1, "Harbour Cars", "Estate"))("Name") = "Estate Plus"
         Click("btnAccept1")
-        Assert.True(WaitFor(Function() "Harbour Motors".Equals(Scalar("SELECT [Name] FROM [Dealers] WHERE [DealerID]=3")) _
-            AndAlso "Estate Plus".Equals(Scalar("SELECT [Name] FROM [Cars] WHERE [CarID]=11"))))
+        ' The row that cannot be written is reported once the rows after it are stored.
+        Assert.True(WaitFor(AddressOf Modal))
+        Assert.Single(Dialogs(Sub() WaitFor(Function() Not Modal())))
+        Assert.Equal("Harbour Motors", Scalar("SELECT [Name] FROM [Dealers] WHERE [DealerID]=3"))
+        Assert.Equal("Estate Plus", Scalar("SELECT [Name] FROM [Cars] WHERE [CarID]=11"))
     End Sub
 
     <Fact>
@@ -316,6 +354,15 @@ Public Class FormTests
         Dim properties As New Hashtable From {{"Nodes", Nothing}, {"Text", Nothing}}
         GetType(DataTreeDesigner).GetMethod("PostFilterProperties", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(New DataTreeDesigner(), New Object() {properties})
         Assert.Equal(New Object() {"Text"}, properties.Keys.Cast(Of Object).ToArray())
+
+        ' On a design surface, Visible and Enabled act on the designer, not on the control.
+        Using surface As New Design.DesignSurface(GetType(Form))
+            Dim host As Design.IDesignerHost = CType(surface.GetService(GetType(Design.IDesignerHost)), Design.IDesignerHost)
+            Dim designed As Control = CType(host.CreateComponent(GetType(DataTreeView)), Control)
+            TypeDescriptor.GetProperties(designed)("Visible").SetValue(designed, False)
+            TypeDescriptor.GetProperties(designed)("Enabled").SetValue(designed, False)
+            Assert.True(designed.Visible AndAlso designed.Enabled)
+        End Using
     End Sub
 
 End Class

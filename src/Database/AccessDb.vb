@@ -50,11 +50,14 @@ Namespace Database
 			Dim cmd As IDbCommand = factory.CreateCommand
 			cmd.Connection = cn
 			cmd.CommandText = sql
+			Dim ra As Integer
 			cn.Open()
-			Dim ra As Integer = cmd.ExecuteNonQuery
-
-			cn.Close()
-			cn.Dispose()
+			Try
+				ra = cmd.ExecuteNonQuery
+			Finally
+				cn.Close()
+				cn.Dispose()
+			End Try
 
 			Return ra
 		End Function
@@ -74,15 +77,17 @@ Namespace Database
 			cmd.Connection = cn
 			cmd.CommandText = sql
 			cn.Open()
-			cmd.ExecuteNonQuery()
+			Try
+				cmd.ExecuteNonQuery()
 
-			If GetID = True Then
-				cmd.CommandText = "SELECT @@IDENTITY"
-				newID = cmd.ExecuteScalar
-			End If
-
-			cn.Close()
-			cn.Dispose()
+				If GetID = True Then
+					cmd.CommandText = "SELECT @@IDENTITY"
+					newID = cmd.ExecuteScalar
+				End If
+			Finally
+				cn.Close()
+				cn.Dispose()
+			End Try
 
 			Return newID
 		End Function
@@ -126,11 +131,14 @@ Namespace Database
 			Dim cmd As IDbCommand = factory.CreateCommand
 			cmd.Connection = cn
 			cmd.CommandText = sql
+			Dim o As Object
 			cn.Open()
-			Dim o As Object = cmd.ExecuteScalar
-
-			cn.Close()
-			cn.Dispose()
+			Try
+				o = cmd.ExecuteScalar
+			Finally
+				cn.Close()
+				cn.Dispose()
+			End Try
 
 			Return o
 		End Function

@@ -12,10 +12,12 @@ Namespace Gui
 		Inherits System.Windows.Forms.Design.ControlDesigner
 
 		''' <summary>
-		''' Called before property filtering. No properties are changed here.
+		''' Called before property filtering. The base designer shadows the control's own
+		''' properties, such as Visible and Enabled, so that they do not act on the design surface.
 		''' </summary>
 		''' <param name="properties">A dictionary of properties.</param>
 		Protected Overrides Sub PreFilterProperties( ByVal properties As System.Collections.IDictionary)
+			MyBase.PreFilterProperties(properties)
 		End Sub
 
 		''' <summary>

@@ -240,6 +240,7 @@ Namespace Gui
                     parentNode.Nodes.Add(node)
                 Next row
             Catch ex As Exception
+                Throw
             End Try
         End Sub
 
@@ -293,7 +294,7 @@ Namespace Gui
                         End If
                     Next
                     ' Remove all the root node's children nodes.
-                    Nodes.Clear()
+                    StateNode.Nodes.Clear()
                     Exit Sub
                 End If
 
@@ -410,7 +411,9 @@ Namespace Gui
                 If node Is SelectedNode Then Exit Sub
 
                 ' The drop target is the node selected during OnDragOver, not the node under the
-                ' drop point. Dropping on the root ends here because the root has no row.
+                ' drop point. Dropping on the root ends here because the root has no row, and
+                ' dropping on empty space because no node is selected there.
+                If SelectedNode Is Nothing Then Exit Sub
                 Dim targetRow As DataRow = CType(SelectedNode.Tag, DataRow)
 
                 If IsNothing(targetRow) Then Exit Sub
@@ -474,7 +477,9 @@ Namespace Gui
         Private Sub SetNewDataRowReferencesForNode(ByVal node As TreeNode, ByVal oldRow As DataRow, ByVal newParentRow As DataRow, ByVal resetThisParentID As Boolean)
             Try
                 Dim row As DataRow = Nothing
-                Dim parentTable As DataTable = newParentRow.Table
+                ' The copy goes into the detail table of the drop target's DataSet, also when the
+                ' target is a primary row.
+                Dim parentTable As DataTable = newParentRow.Table.DataSet.Tables(ForeignRule.TableName)
 
                 ' unlink row from old table and link to newParent
                 row = CopyRowToNewTable(oldRow, parentTable)
@@ -484,8 +489,9 @@ Namespace Gui
 
                 ' Only the top dragged row is attached to the drop target. Descendants keep the
                 ' parent ID copied from their old rows, while every copied row takes the target
-                ' row's foreign key.
-                If resetThisParentID Then row(ForeignRule.ParentIDColumn) = newParentRow(ForeignRule.PrimaryKeyColumn)
+                ' row's foreign key. Dropped on a primary row, the top row becomes a top-level
+                ' detail row, with parent ID -1.
+                If resetThisParentID Then row(ForeignRule.ParentIDColumn) = If(newParentRow.Table Is parentTable, newParentRow(ForeignRule.PrimaryKeyColumn), -1)
 
                 ' link row to parentTable
                 parentTable.Rows.Add(row)
@@ -493,10 +499,13 @@ Namespace Gui
                 ' update the tag value for the node.
                 node.Tag = row
 
-                ' continue recurring
+                ' continue recurring; each child's original row is deleted once it is copied, as
+                ' OnDragDrop deletes the top one.
                 Dim child As TreeNode
                 For Each child In node.Nodes
-                    Me.SetNewDataRowReferencesForNode(child, CType(child.Tag, DataRow), newParentRow, False)
+                    Dim childRow As DataRow = CType(child.Tag, DataRow)
+                    Me.SetNewDataRowReferencesForNode(child, childRow, newParentRow, False)
+                    childRow.Delete()
                 Next
             Catch ex As Exception
                 Throw New Exception("Error occured: SetNewDataRowReferencesForNode")
@@ -700,8 +709,9 @@ Namespace Gui
                 If ds.Tables.Count < 2 Then Exit Function
                 Dim dlgt As New TaskDelegate(AddressOf DelegateFunction)
                 ' BeginInvoke runs DelegateFunction on a thread-pool thread. TreeUpdated handlers
-                ' that touch controls must marshal back to the UI thread.
-                dlgt.BeginInvoke(ds, Nothing, Nothing)
+                ' that touch controls must marshal back to the UI thread. EndInvoke is called when
+                ' it is done.
+                dlgt.BeginInvoke(ds, New AsyncCallback(AddressOf dlgt.EndInvoke), Nothing)
                 Return True
             Catch ex As Exception
                 ' Return false, a failure
@@ -716,6 +726,13 @@ Namespace Gui
                 ' One update of a DataSet at a time: the last one to run reads the rows after
                 ' every change that queued an update, and no older read is written after it.
                 SyncLock ds
+                    ' The rows are read from a copy made on the tree's own thread, the one that
+                    ' changes them, so that no row changes while it is read. Without a window no
+                    ' thread changes them any more, and they are read as they are.
+                    Try
+                        ds = CType(Me.Invoke(New Func(Of DataSet)(AddressOf ds.Copy)), DataSet)
+                    Catch ex As InvalidOperationException
+                    End Try
                     Dim dt As DataTable
                     For Each dt In ds.Tables
                         Dim et As EditType = EditType.Foreign

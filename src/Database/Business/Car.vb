@@ -195,7 +195,7 @@ Namespace Database.Business
       Dim Out As StringBuilder = New StringBuilder()
       Out.Append("CarID=" + Me.CarID.ToString() + "::")
       Out.Append("DealerID=" + Me.DealerID.ToString() + "::")
-      Out.Append("Name=" + Me.Name.ToString() + "::")
+      Out.Append("Name=" + Me.Name + "::")
       Out.Append("ParentID=" + Me.ParentID.ToString() + "::")
       Out.Append("Sequence=" + Me.Sequence.ToString() + "::")
       Return Out.ToString()

@@ -153,7 +153,7 @@ Namespace Database.Business
     Public Overrides Function ToString() As String
       Dim Out As StringBuilder = New StringBuilder()
       Out.Append("DealerID=" + Me.DealerID.ToString() + "::")
-      Out.Append("Name=" + Me.Name.ToString() + "::")
+      Out.Append("Name=" + Me.Name + "::")
       Out.Append("Sequence=" + Me.Sequence.ToString() + "::")
       Return Out.ToString()
     End Function

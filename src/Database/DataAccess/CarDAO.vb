@@ -4,6 +4,7 @@ Imports System.Text
 Imports System.Data
 
 Namespace Database.DataAccess
+  <Serializable()> _
   Public Class CarDAO
 
 #Region " Constructors "
@@ -43,6 +44,7 @@ Namespace Database.DataAccess
       db = Nothing
       Dim row As DataRow = Nothing
 
+      If dt.Rows.Count = 0 Then Return Nothing
       row = dt.Rows(0)
 
       Dim biz As New Car()

@@ -10,6 +10,7 @@ Imports Sample.Database
 Imports Sample.Database.Business
 
 Namespace Database.DataAccess
+	<Serializable()> _
 	Public Class DealerDAO
 
 		#Region " Declarations "
@@ -46,6 +47,7 @@ Namespace Database.DataAccess
 			db = Nothing
 
 			Dim dr As DataRow = Nothing
+			If dt.Rows.Count = 0 Then Return Nothing
 			dr = dt.Rows(0)
 
 			Dim o As New Business.Dealer

@@ -110,6 +110,7 @@ Namespace Database.Proxy
 			End Get
 			Set(ByVal Value As ArrayList)
 				m_Cars = Value
+				IsInitialized = True
 			End Set
 		End Property
 

@@ -119,7 +119,7 @@ Namespace Database.Transition
 
 			sb.Append("CarID=" & CarID.ToString & "::")
 			sb.Append("DealerID=" & DealerID.ToString & "::")
-			sb.Append("Name=" & Name.ToString & "::")
+			sb.Append("Name=" & Name & "::")
 			sb.Append("ParentID=" & ParentID.ToString & "::")
 			sb.Append("Sequence=" & Sequence.ToString & "::")
 

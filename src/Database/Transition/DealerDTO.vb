@@ -107,7 +107,7 @@ Namespace Database.Transition
 			Dim sb As StringBuilder = New StringBuilder
 
 			sb.Append("DealerID=" & DealerID.ToString & "::")
-			sb.Append("Name=" & Name.ToString & "::")
+			sb.Append("Name=" & Name & "::")
 			sb.Append("Sequence=" & Sequence.ToString & "::")
 
 			Return sb.ToString
