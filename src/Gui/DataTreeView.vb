@@ -1,8 +1,6 @@
 Imports System.ComponentModel.Design
 Imports System.ComponentModel
-Imports Sample.DataTree
 Imports System.Threading
-Imports Sample.Debug
 Imports Sample.Rules
 Imports Sample.Database
 Imports System.Text
