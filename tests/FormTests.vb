@@ -69,7 +69,7 @@ Public Class FormTests
         Raise(tree, "OnDragEnter", e)
         Raise(tree, "OnDragOver", e)
         Raise(tree, "OnDragOver", e)
-        If e.Effect = DragDropEffects.Move Then Raise(tree, "OnDragDrop", tree, e)
+        If e.Effect = DragDropEffects.Move Then Raise(tree, "OnDragDrop", e)
         Return e.Effect
     End Function
 

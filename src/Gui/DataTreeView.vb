@@ -397,7 +397,7 @@ Namespace Gui
         End Sub
 
         ' This is a draggable node by definition.
-        Protected Sub OnDragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles Me.DragDrop
+        Protected Sub DataTreeView_DragDrop(ByVal sender As Object, ByVal e As DragEventArgs) Handles Me.DragDrop
             Try
                 If Not e.Data.GetDataPresent(NodeObject, True) Then Exit Sub
                 Dim node As TreeNode = CType(e.Data.GetData(NodeObject), TreeNode)
@@ -498,7 +498,7 @@ Namespace Gui
                 node.Tag = row
 
                 ' continue recurring; each child's original row is deleted once it is copied, as
-                ' OnDragDrop deletes the top one.
+                ' DataTreeView_DragDrop deletes the top one.
                 Dim child As TreeNode
                 For Each child In node.Nodes
                     Dim childRow As DataRow = CType(child.Tag, DataRow)
