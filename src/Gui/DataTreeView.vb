@@ -440,7 +440,7 @@ Namespace Gui
 
                     ' The nodes are not from the same treeview,
                     ' so the rows are copied into the target table.
-                    Me.SetNewDataRowReferencesForNode(CType(node, TreeNode), CType(row, DataRow), CType(targetRow, DataRow), True)
+                    Me.SetNewDataRowReferencesForNode(node, row, targetRow, True)
 
                     '  Then delete the original row
                     row.Delete()
