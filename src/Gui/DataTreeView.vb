@@ -187,15 +187,15 @@ Namespace Gui
             Try
                 Dim childText As String
                 Dim childID As Integer
-                Dim ForeignProperty As String = _
+                Dim filter As String = _
                 "[" + ForeignRule.ForeignKeyColumn + "]=" + PrimaryValue.ToString
-                ForeignProperty = _
-                ForeignProperty + " AND [" + _
+                filter = _
+                filter + " AND [" + _
                 ForeignRule.ParentIDColumn + "] < 0" 'If left < 0 then it is a root node.
                 ' Only top-level detail rows are picked, which are those with a negative parent
                 ' ID. For a primary key of 7 the filter reads "[FK]=7 AND [ParentID] < 0", sorted
                 ' by the sort column.
-                Dim foreignRows() As DataRow = ds.Tables(ForeignRule.TableName).Select(ForeignProperty, ForeignRule.SortByColumn + " ASC")
+                Dim foreignRows() As DataRow = ds.Tables(ForeignRule.TableName).Select(filter, ForeignRule.SortByColumn + " ASC")
 
 
                 Dim childRow As DataRow
@@ -222,12 +222,12 @@ Namespace Gui
         ''' </summary>
         Private Sub AddGrandChildren(ByVal ds As DataSet, ByVal parentNode As TreeNode, ByVal ParentValue As Integer)
             Try
-                Dim looking As String
+                Dim filter As String
 
                 Dim childText As String
-                looking = _
+                filter = _
                 "[" + ForeignRule.ParentIDColumn + "]=" + ParentValue.ToString
-                Dim childRows() As DataRow = ds.Tables(ForeignRule.TableName).Select(looking, ForeignRule.SortByColumn + " ASC")
+                Dim childRows() As DataRow = ds.Tables(ForeignRule.TableName).Select(filter, ForeignRule.SortByColumn + " ASC")
                 Dim row As DataRow
 
 
@@ -259,14 +259,14 @@ Namespace Gui
             End Try
         End Sub
 
-        Public Sub DeleteNode(ByVal StateNode As TreeNode)
+        Public Sub DeleteNode(ByVal node As TreeNode)
             ' Use this to delete a node
             ' (if LabelEdit is True, user can "rename" node label only)
             Try
-                If StateNode Is Nothing Then Exit Sub
+                If node Is Nothing Then Exit Sub
                 Dim cancelDelete As Boolean = False
                 Dim e As TreeViewCancelEventArgs = _
-                  New TreeViewCancelEventArgs(StateNode, _
+                  New TreeViewCancelEventArgs(node, _
                     cancelDelete, TreeViewAction.Unknown)
                 ' Listeners can veto the delete by setting e.Cancel.
                 RaiseEvent BeforeDeleteNode(Me, e)
@@ -274,11 +274,11 @@ Namespace Gui
 
                 ' Okay to delete...
                 Dim row As DataRow
-                If StateNode Is Nodes(0) Then
+                If node Is Nodes(0) Then
                     ' Is root node.
                     If Not _AllowRootNodeDelete Then Exit Sub
                     ' Mark each child node for deletion
-                    Dim childNodes As System.Windows.Forms.TreeNodeCollection = StateNode.Nodes
+                    Dim childNodes As System.Windows.Forms.TreeNodeCollection = node.Nodes
                     Dim currentNode As TreeNode
                     For Each currentNode In childNodes
                         row = CType(currentNode.Tag, DataRow)
@@ -292,14 +292,14 @@ Namespace Gui
                         End If
                     Next
                     ' Remove all the root node's children nodes.
-                    StateNode.Nodes.Clear()
+                    node.Nodes.Clear()
                     Exit Sub
                 End If
 
 
                 ' The delete goes primary row, or detail row plus its direct child nodes, matching
                 ' the depth built by AddGrandChildren.
-                row = CType(StateNode.Tag, DataRow)
+                row = CType(node.Tag, DataRow)
                 '  The update writes only a subset of the data.
                 '  There is one row mark for delete.
                 '  And every one of its children is too.
@@ -310,7 +310,7 @@ Namespace Gui
                     ' Adjust the marked row to the proper level.
                     ' They may be multiple children to one foreign too.
                     If tableName = ForeignRule.TableName Then
-                        Dim childNodes As System.Windows.Forms.TreeNodeCollection = StateNode.Nodes
+                        Dim childNodes As System.Windows.Forms.TreeNodeCollection = node.Nodes
                         Dim currentNode As TreeNode
                         For Each currentNode In childNodes
                             row = CType(currentNode.Tag, DataRow)
@@ -322,7 +322,7 @@ Namespace Gui
                             End If
                         Next
                         ' Get the foreign key value for the root folder.
-                        row = CType(StateNode.Tag, DataRow)
+                        row = CType(node.Tag, DataRow)
                         If Not IsNothing(row) Then
                             Dim id As Integer = row(ForeignRule.PrimaryKeyColumn)
                             row.Delete()
@@ -338,7 +338,7 @@ Namespace Gui
                     End If
                 End If
                 ' The node leaves the tree even when its Tag holds no row.
-                StateNode.Remove()
+                node.Remove()
             Catch ex As Exception
                 Throw
             End Try
@@ -615,13 +615,13 @@ Namespace Gui
         Private Sub SetRowSortOrder(ByVal node As TreeNode, ByVal newIndex As Integer)
             Try
                 Dim row As DataRow = CType(node.Tag, DataRow)
-                Dim ruler As IRule = PrimaryRule
+                Dim rule As IRule = PrimaryRule
                 ' Rows from any table other than the detail table are treated as primary rows.
                 If row.Table.TableName = ForeignRule.TableName Then
-                    ruler = ForeignRule
+                    rule = ForeignRule
                 End If
 
-                row(ruler.SortByColumn) = newIndex
+                row(rule.SortByColumn) = newIndex
                 ' Each row change queues its own update. Reordering 3 siblings in a two-table
                 ' dataset raises TreeUpdated 6 times.
                 UpdateHierarchy(row.Table.DataSet)
