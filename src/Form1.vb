@@ -239,7 +239,7 @@ Public Class Form1
 		Dim dr As DataRow = Nothing
 		Dim tn As TreeNode = Nothing
 		Dim selectedRow As DataRow = Nothing
-		Dim newID As Integer = 0
+		Dim newSequence As Integer = 0
 
 		Try
 
@@ -253,16 +253,16 @@ Public Class Form1
 				Dim dealer As New Dealer
 				' The new sequence is one past the selected row's: a selected sequence of 3 gives
 				' 4. Siblings are not renumbered here.
-				newID = (Integer.Parse(selectedRow(tv.PrimaryRule.SortByColumn).ToString) + 1)
+				newSequence = (Integer.Parse(selectedRow(tv.PrimaryRule.SortByColumn).ToString) + 1)
 				dr(tv.PrimaryRule.TextColumn) = "Untitled"
-				dr(tv.PrimaryRule.SortByColumn) = newID
+				dr(tv.PrimaryRule.SortByColumn) = newSequence
 
 				' The row joins the table before the insert, so its key column is filled only
 				' after the facade returns the new ID.
 				dt.Rows.Add(dr)
 				With dealer
 					.Name = CStr(dr(tv.PrimaryRule.TextColumn))
-					.Sequence = newID
+					.Sequence = newSequence
 				End With
 				dealer.DealerID = facade.InsertDealer(dealer)
 
@@ -279,12 +279,12 @@ Public Class Form1
 				Dim dealerID As Integer = CInt(selectedRow(tv.ForeignRule.ForeignKeyColumn))
 				Dim parentID As Integer = CInt(selectedRow(tv.ForeignRule.PrimaryKeyColumn))
 
-				newID = (Integer.Parse(selectedRow(tv.ForeignRule.SortByColumn).ToString) + 1)
+				newSequence = (Integer.Parse(selectedRow(tv.ForeignRule.SortByColumn).ToString) + 1)
 				dr(tv.ForeignRule.ForeignKeyColumn) = dealerID
 				dr(tv.ForeignRule.ParentIDColumn) = parentID
 
 				dr(tv.ForeignRule.TextColumn) = "Untitled"
-				dr(tv.ForeignRule.SortByColumn) = newID
+				dr(tv.ForeignRule.SortByColumn) = newSequence
 
 				dt.Rows.Add(dr)
 
@@ -295,7 +295,7 @@ Public Class Form1
 					.DealerID = dealerID
 					.ParentID = parentID
 					.Name = CStr(dr(tv.ForeignRule.TextColumn))
-					.Sequence = newID
+					.Sequence = newSequence
 				End With
 
 				car.CarID = facade.InsertCars(car)
@@ -570,7 +570,7 @@ Public Class Form1
 	End Sub
 #End Region
 
-	Private Sub cmdExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
+	Private Sub btnExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExit.Click
 		' Application.Exit after Close also ends the message loop if other forms are open.
 		Me.Close()
 		Application.Exit()
