@@ -14,7 +14,7 @@ Namespace Database
 		#Region " Constructors "
 
 		Public Sub New()
-			MyBase.new()
+			MyBase.New()
 		End Sub
 
 		Public Sub New(ByVal biz As Business.Car)
@@ -50,7 +50,7 @@ Namespace Database
 		#Region " Constructors "
 
 		Public Sub New()
-			MyBase.new()
+			MyBase.New()
 		End Sub
 
 		Public Sub New(ByVal biz As Business.Dealer)

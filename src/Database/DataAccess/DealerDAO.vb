@@ -164,8 +164,8 @@ Namespace Database.DataAccess
 
 			sql.Append(")")
 
-			Dim db As AccessDB = New AccessDB
-			Dim newId As Integer = CType(db.Insert(sql.ToString, True), Integer)
+			Dim db As AccessDb = New AccessDb
+			Dim newID As Integer = CType(db.Insert(sql.ToString, True), Integer)
 			db = Nothing
 
 			Return newID
