@@ -38,17 +38,13 @@ Namespace Database
 
 		Public Function GetCar(ByVal ID As Integer) As Car
 
-			Dim o As Business.Car = m_CarDAO.GetByPrimaryKey(ID)
-
-			Return o
+			Return m_CarDAO.GetByPrimaryKey(ID)
 
 		End Function
 
 		Public Function InsertCar(ByVal biz As Business.Car) As Integer
 
-			Dim newID = m_CarDAO.Insert(biz)
-
-			Return newID
+			Return m_CarDAO.Insert(biz)
 
 		End Function
 
@@ -66,9 +62,7 @@ Namespace Database
 
 		Public Function GetAllCars() As ArrayList
 
-			Dim collCars As ArrayList = m_CarDAO.GetAllCars
-
-			Return collCars
+			Return m_CarDAO.GetAllCars
 
 		End Function
 

@@ -40,17 +40,13 @@ Namespace Database
 
 		Public Function GetDealer(ByVal ID As Integer) As Dealer
 
-			Dim o As Business.Dealer = m_DealerDAO.GetByPrimaryKey(ID)
-
-			Return o
+			Return m_DealerDAO.GetByPrimaryKey(ID)
 
 		End Function
 
 		Public Function InsertDealer(ByVal biz As Business.Dealer) As Integer
 
-			Dim newID = m_DealerDAO.Insert(biz)
-
-			Return newID
+			Return m_DealerDAO.Insert(biz)
 
 		End Function
 
@@ -68,9 +64,7 @@ Namespace Database
 
 		Public Function GetAllDealers() As ArrayList
 
-			Dim collDealers As ArrayList = m_DealerDAO.GetAllDealers
-
-			Return collDealers
+			Return m_DealerDAO.GetAllDealers
 
 		End Function
 
@@ -89,9 +83,7 @@ Namespace Database
 
 		Public Function InsertCars(ByVal biz As Business.Car) As Integer
 
-			Dim newID = m_CarDAO.Insert(biz)
-
-			Return newID
+			Return m_CarDAO.Insert(biz)
 
 		End Function
 
